@@ -5,7 +5,7 @@ Imports System.Xml
 ''' Shared table of display texts keyed by the "area" attribute, e.g. "Message/ErrorFTP", loaded
 ''' from lang\&lt;lang&gt;\language.xml.
 ''' </summary>
-Class MessageManager
+Public Class MessageManager
 
     ''' <summary>
     ''' XMLファイルから読み込んだ言語定義一覧を格納する.
@@ -13,8 +13,7 @@ Class MessageManager
     Private Shared m_MessageList As New Dictionary(Of String, String)
 
     Public Shared Sub SetLanguage(ByVal lang As String)
-        ' AssemblyLocation is concatenated directly, so it must end with a path separator.
-        Dim LOG_FILE_NAME As String = CommonPath.AssemblyLocation & "lang\{0}\language.xml"
+        Dim LOG_FILE_NAME As String = Path.Combine(CommonPath.AssemblyLocation, "lang", "{0}", "language.xml")
         Dim paraorder As String = [String].Format(LOG_FILE_NAME, lang)
 
 

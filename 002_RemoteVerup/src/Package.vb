@@ -20,16 +20,16 @@ Public Class Package
         ' The file is read as UTF-16 (Encoding.Unicode).
         Dim ini As IniFile = New IniFile(verFile, System.Text.Encoding.Unicode)
 
-        m_app = [String].Format("{0} {1} {2}", ini.GetString("Version", "Machine", ""), _
-                       ini.GetString("Version", "Version", ""), _
-                       ini.GetString("Version", "Date", ""))
+        m_app = [String].Format("{0} {1} {2}", ini.ReadString("Version", "Machine", ""), _
+                       ini.ReadString("Version", "Version", ""), _
+                       ini.ReadString("Version", "Date", ""))
 
         ' Each value is a VB Like pattern. The "*" default matches any string, so a missing key
         ' never demands an update.
-        m_camFpga = ini.GetString("Version", "CameraFPGA", "*")
-        m_camDriver = ini.GetString("Version", "CameraDriver", "*")
-        m_ecatFpga = ini.GetString("Version", "EcatDioFPGA", "*")
-        m_ecatDriver = ini.GetString("Version", "EcatDioDriver", "*")
+        m_camFpga = ini.ReadString("Version", "CameraFPGA", "*")
+        m_camDriver = ini.ReadString("Version", "CameraDriver", "*")
+        m_ecatFpga = ini.ReadString("Version", "EcatDioFPGA", "*")
+        m_ecatDriver = ini.ReadString("Version", "EcatDioDriver", "*")
     End Sub
 
     Public ReadOnly Property IsExist As Boolean
