@@ -457,6 +457,20 @@ Public Class FTPControl
 
             Next
 
+            '-- ローカルのファイルをアップロードし、サブフォルダも同様に同期する
+            For Each localFile As String In Directory.GetFiles(srcFolderName)
+                If Not UploadFile(localFile, destFolderName + "/" + Path.GetFileName(localFile), userId, pass) Then
+                    Return False
+                End If
+            Next
+            For Each localFolder As String In Directory.GetDirectories(srcFolderName)
+                Dim destFolder = destFolderName + "/" + Path.GetFileName(localFolder)
+                CreateFolder(destFolder, userId, pass)
+                If Not SyncFolder(localFolder, destFolder, userId, pass) Then
+                    Return False
+                End If
+            Next
+
 
         Catch ex As Exception
             ret = False
