@@ -23,6 +23,7 @@ Public Class ProgressForm
         Me.ProgressBar1.Style = ProgressBarStyle.Continuous
 
         If Me.m_background IsNot Nothing Then
+            Me.m_background.WorkerReportsProgress = True
             AddHandler Me.m_background.RunWorkerCompleted, AddressOf m_background_RunWorkerCompleted
         End If
     End Sub
@@ -65,6 +66,17 @@ Public Class ProgressForm
         ' this closed form.
         RemoveHandler Me.m_background.RunWorkerCompleted, AddressOf m_background_RunWorkerCompleted
         Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' A job that reports its steps gets a bar that follows them; one that reports nothing keeps the
+    ''' marquee.
+    ''' </summary>
+    Private Sub m_background_ProgressChanged(ByVal sender As Object, ByVal e As ProgressChangedEventArgs) Handles m_background.ProgressChanged
+        Dim state = DirectCast(e.UserState, ProgressState)
+        Me.Text = state.Title & " : " & state.Text
+        Me.ProgressBar1.Style = ProgressBarStyle.Continuous
+        Me.ProgressBar1.Value = e.ProgressPercentage
     End Sub
 
     Public ReadOnly Property WokerResult() As Object
