@@ -211,7 +211,7 @@ Public Class FTPControl
             '-- ディレクトリを作成
             If (force) Then
                 ' When force is set, a failed create aborts before any download.
-                ret = CreateFolder(destFolderName, userId, pass)
+                ret = Directory.CreateDirectory(destFolderName).Exists
                 If (ret = False) Then
                     Return ret
                 End If
@@ -360,7 +360,7 @@ Public Class FTPControl
             'ファイル一覧をString配列にする
             Dim r As StreamReader = New StreamReader(ftpStream)
             Dim s As String = r.ReadToEnd()
-            filelist = s.Split(ControlChars.CrLf)
+            filelist = s.Split(New String() {ControlChars.CrLf}, StringSplitOptions.RemoveEmptyEntries)
 
         Catch ex As SystemException
             Console.WriteLine("{0}", ex.Message)
