@@ -39,6 +39,10 @@ namespace ControllerUpdate.Tests
             info.EnvironmentVariables["HOME"] = root;
             using (Process process = Process.Start(info))
             {
+                if (!process.WaitForExit(60000))
+                {
+                    process.Kill();
+                }
                 process.WaitForExit();
                 return process.ExitCode;
             }
