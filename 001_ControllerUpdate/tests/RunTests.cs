@@ -41,7 +41,9 @@ namespace ControllerUpdate.Tests
             {
                 if (!process.WaitForExit(60000))
                 {
+                    // A run that hangs is ended with the helper that it started.
                     process.Kill();
+                    Process.Start("pkill", "-f " + info.WorkingDirectory).WaitForExit();
                 }
                 process.WaitForExit();
                 return process.ExitCode;
