@@ -456,7 +456,7 @@ Public Class FZ_VBSupport
 
         ' "6.30" becomes 6.3 * 100 = 630, and "6.3" gives the same. CInt rounds, so a product such
         ' as 629.9999 still becomes 630.
-        Dim ver As Integer = CInt(CDbl(m.Groups(1).Value) * 100)
+        Dim ver As Integer = CInt(Double.Parse(m.Groups(1).Value, Globalization.CultureInfo.InvariantCulture) * 100)
 
         Return ver
 

@@ -44,8 +44,6 @@ Public Class MessageManager
 
                             ' A repeated area overwrites the earlier entry.
                             m_MessageList(key) = value
-                            If xmlin.Read() AndAlso xmlin.IsStartElement() Then
-                            End If
                         End If
                     End If
                 End While

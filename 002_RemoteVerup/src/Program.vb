@@ -54,8 +54,8 @@ Module Program
 
             Application.Run(frm)
 
-            ' A cancelled run keeps the initial False result and exits with -1.
-            If (frm.Cancel = False) Then
+            ' A cancelled run, or a job that threw, keeps the initial False result and exits with -1.
+            If (frm.Cancel = False) AndAlso (frm.WokerResult IsNot Nothing) Then
                 workRet = DirectCast(frm.WokerResult, WorkerRet)
             End If
         End Using
@@ -122,6 +122,7 @@ Module Program
             FZ_VBSupport.GetFile(errFile, tempFile)
 
             Dim errTxt As String = File.ReadAllText(tempFile)
+            File.Delete(tempFile)
             workRet.Result = False
             workRet.ErrorString = errTxt
         Else
@@ -199,10 +200,11 @@ Module Program
 
     Private Sub WorkCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
         Dim baseform = DirectCast(sender, Form)
-        Dim workRet = DirectCast(e.Result, WorkerRet)
+        ' A job that threw has no result; its exception's message is shown as the error.
+        Dim workRet = If(e.Error Is Nothing, DirectCast(e.Result, WorkerRet), New WorkerRet(False, e.Error.Message))
 
-        ' A False result with an empty ErrorString still shows the normal completion message.
-        If (workRet IsNot Nothing) AndAlso (workRet.Result = False) AndAlso (workRet.ErrorString <> "") Then
+        ' A False result shows its ErrorString, even an empty one, instead of the completion message.
+        If (workRet IsNot Nothing) AndAlso (workRet.Result = False) Then
             MessageDialog.ShowMessageDialog(baseform, workRet.ErrorString, "ERROR", _
                         MessageBoxButtons.OK, MessageBoxIcon.Error)
         Else

@@ -56,8 +56,11 @@ Public Class ProgressForm
     End Sub
 
     Private Sub m_background_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
-        ' Stored first so WorkCompleted handlers can already read WokerResult.
-        Me.m_result = e.Result
+        ' Stored first so WorkCompleted handlers can already read WokerResult. A job that threw or
+        ' was cancelled has none, and reading it would throw.
+        If (e.Error Is Nothing) AndAlso (Not e.Cancelled) Then
+            Me.m_result = e.Result
+        End If
 
         'バックグラウンドの処理完了
         RaiseEvent WorkCompleted(Me, e)

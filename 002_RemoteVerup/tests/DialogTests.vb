@@ -14,4 +14,19 @@ Public Class DialogTests
         Assert.True(check)
     End Sub
 
+    <Fact>
+    Public Sub JobThatThrowsReachesTheCallerAndClosesTheForm()
+        Dim worker As New ComponentModel.BackgroundWorker
+        AddHandler worker.DoWork, Sub(sender, e) Throw New IOException("Disk full.")
+        Dim failure As Exception = Nothing
+        Using form As New ProgressForm(worker, Nothing), timeout As New Timer With {.Interval = 10000}
+            AddHandler form.WorkCompleted, Sub(sender, e) failure = e.Error
+            AddHandler timeout.Tick, Sub(sender, e) form.Close()
+            timeout.Start()
+            Application.Run(form)
+            Assert.Null(form.WokerResult)
+        End Using
+        Assert.Equal("Disk full.", failure?.Message)
+    End Sub
+
 End Class

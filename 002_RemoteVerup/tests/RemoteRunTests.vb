@@ -42,15 +42,17 @@ Public Class RemoteRunTests
         Assert.Contains("verup\startup.lnk", macro(1))
     End Sub
 
-    <Fact>
-    Public Sub ErrorLogOfTheDeployerIsShownAsTheError()
+    <Theory>
+    <InlineData("Deploy failed.")>
+    <InlineData("")>
+    Public Sub ErrorLogOfTheDeployerIsShownAsTheError(ByVal errorText As String)
         Dim ctl As New Controller()
         MakePackage()
         Directory.CreateDirectory(Path.Combine(ctl.DataDir, "RAMDisk"))
-        File.WriteAllText(Path.Combine(ctl.DataDir, "RAMDisk", "Error.log"), "Deploy failed.")
+        File.WriteAllText(Path.Combine(ctl.DataDir, "RAMDisk", "Error.log"), errorText)
         Using op As New DialogOperator()
             Assert.Equal(-1, RunRemoteVerup(ctl))
-            Assert.Equal("Deploy failed.", op.Messages(1))
+            Assert.Equal(errorText, op.Messages(1))
         End Using
         Assert.Single(ctl.MacroLines())
     End Sub

@@ -11,6 +11,19 @@ Public Class RuleTests
         Assert.Equal("Message/Unknown", MessageManager.GetText("Message", "Unknown"))
         MessageManager.SetLanguage("none")
         Assert.Equal("OK", MessageManager.GetText("Dialog", "MenuOK"))
+
+        ' Level elements that follow each other with nothing between are all read.
+        Dim folder = Path.Combine(CommonPath.AssemblyLocation, "lang", "packed")
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(Path.Combine(folder, "language.xml"), _
+            "<libs><level area=""A/a"" text=""1""/><level area=""A/b"" text=""2""/></libs>")
+        Try
+            MessageManager.SetLanguage("packed")
+            Assert.Equal({"1", "2"}, {MessageManager.GetText("A/a"), MessageManager.GetText("A/b")})
+        Finally
+            Directory.Delete(folder, True)
+            MessageManager.SetLanguage("eng")
+        End Try
     End Sub
 
     <Fact>

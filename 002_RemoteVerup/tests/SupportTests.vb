@@ -17,11 +17,18 @@ Public Class SupportTests
     End Sub
 
     <Theory>
-    <InlineData("Ver.6.29", False)>
-    <InlineData("Ver.6.30", True)>
-    Public Sub RemoteUpdateNeedsVersion630(ByVal version As String, ByVal supported As Boolean)
+    <InlineData("Ver.6.29", False, "en-US")>
+    <InlineData("Ver.6.30", True, "en-US")>
+    <InlineData("Ver.6.10", False, "de-DE")>
+    Public Sub RemoteUpdateNeedsVersion630(ByVal version As String, ByVal supported As Boolean, ByVal culture As String)
         Dim ctl As New Controller("LocalVersion=" & version)
-        Assert.Equal(supported, FZ_VBSupport.IsSupportedVersion())
+        Dim saved = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(culture)
+        Try
+            Assert.Equal(supported, FZ_VBSupport.IsSupportedVersion())
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = saved
+        End Try
     End Sub
 
     <Fact>
