@@ -587,8 +587,10 @@ namespace ControllerUpdate
                 processInfo.Verb = "runas";
 
             }
-            System.Diagnostics.Process process = System.Diagnostics.Process.Start(processInfo);
-            process.WaitForExit();
+            using (System.Diagnostics.Process process = System.Diagnostics.Process.Start(processInfo))
+            {
+                process.WaitForExit();
+            }
         }
     }
 }

@@ -12,6 +12,8 @@ namespace ControllerUpdate
     {
         const string SETTING_FILE = "ControllerUpdate.ini";
 
+        static System.Diagnostics.Process process = null;
+
         /// <summary>
         /// アプリケーションのメイン エントリ ポイントです。
         /// </summary>
@@ -33,7 +35,6 @@ namespace ControllerUpdate
             Application.EnableVisualStyles();
             Application.SetCompatibleTextRenderingDefault(false);
 
-            System.Diagnostics.Process process = null;
             string path;
 
             // On these controller types a helper process is started to close dialog windows while
@@ -47,8 +48,11 @@ namespace ControllerUpdate
 
             BackgroundWorker bw = new BackgroundWorker();
             bw.DoWork += new DoWorkEventHandler(background_DoWork);
-            // The form drives the background worker; the step loop runs in background_DoWork.
-            Application.Run(new ProgressForm(bw, null));
+            // The form drives the background worker; the step loop runs in background_DoWork. A
+            // step that throws ends the run as an unhandled exception does.
+            ProgressForm form = new ProgressForm(bw, null);
+            form.WorkCompleted += (sender, e) => { if (e.Error != null) CurrentDomain_UnhandledException(sender, new UnhandledExceptionEventArgs(e.Error, true)); };
+            Application.Run(form);
 
             if (process != null)
             {
@@ -85,7 +89,7 @@ namespace ControllerUpdate
 
         /// <summary>
         /// Any unhandled exception shows its message and ends the process with exit code 1, even if
-        /// showing the message fails.
+        /// showing the message fails; the helper process is killed first.
         /// </summary>
         static void CurrentDomain_UnhandledException(object sender, UnhandledExceptionEventArgs e)
         {
@@ -96,6 +100,10 @@ namespace ControllerUpdate
             }
             finally
             {
+                if (process != null)
+                {
+                    process.Kill();
+                }
                 Environment.Exit(1);
             }
         }
