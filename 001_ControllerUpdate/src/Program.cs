@@ -89,7 +89,7 @@ namespace ControllerUpdate
 
         /// <summary>
         /// Any unhandled exception shows its message and ends the process with exit code 1, even if
-        /// showing the message fails; the helper process is killed first.
+        /// showing the message fails; the helper process is killed before the exit.
         /// </summary>
         static void CurrentDomain_UnhandledException(object sender, UnhandledExceptionEventArgs e)
         {
