@@ -13,13 +13,13 @@ Public Class MessageManager
     Private Shared m_MessageList As New Dictionary(Of String, String)
 
     Public Shared Sub SetLanguage(ByVal lang As String)
-        Dim LOG_FILE_NAME As String = Path.Combine(CommonPath.AssemblyLocation, "lang", "{0}", "language.xml")
-        Dim paraorder As String = [String].Format(LOG_FILE_NAME, lang)
+        Dim LANGUAGE_FILE_NAME As String = Path.Combine(CommonPath.AssemblyLocation, "lang", "{0}", "language.xml")
+        Dim languageFile As String = [String].Format(LANGUAGE_FILE_NAME, lang)
 
 
         ' A missing file keeps the current table, which is empty at start, so texts fall back to
         ' their keys.
-        If Not File.Exists(paraorder) Then
+        If Not File.Exists(languageFile) Then
             Return
         End If
 
@@ -28,7 +28,7 @@ Public Class MessageManager
         Dim xmlin As XmlReader
 
         ' XmlReaderのインスタンスを生成する 
-        xmlin = XmlReader.Create(paraorder)
+        xmlin = XmlReader.Create(languageFile)
 
         ' libs ノード以外は読み飛ばす
         While xmlin.Read()
