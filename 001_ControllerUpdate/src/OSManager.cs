@@ -51,14 +51,14 @@ namespace ControllerUpdate
 
             IntPtr hQuery;
             UInt32 ret;
-            UInt32 pe = PdhOpenQuery(
+            PdhOpenQuery(
                 null,
-                (IntPtr)0x0,
+                IntPtr.Zero,
                 out hQuery);
 
             IntPtr hCounter;
             bool isUpdate = true;
-            ret = PdhAddCounter(hQuery, "\\LogicalDisk(M:)\\Avg. Disk Bytes/Transfer", (IntPtr)0x0, out hCounter);
+            ret = PdhAddCounter(hQuery, "\\LogicalDisk(M:)\\Avg. Disk Bytes/Transfer", IntPtr.Zero, out hCounter);
             if (ret == ERROR_SUCCESS)
             {
                 isUpdate = false;
@@ -82,14 +82,13 @@ namespace ControllerUpdate
 
             try
             {
-                object regValue = null;
-                regValue = Registry.GetValue("HKEY_LOCAL_MACHINE\\SYSTEM\\CurrentControlSet\\Services\\i8042prt\\Parameters", "LayerDriver JPN", "");
+                object regValue = Registry.GetValue("HKEY_LOCAL_MACHINE\\SYSTEM\\CurrentControlSet\\Services\\i8042prt\\Parameters", "LayerDriver JPN", "");
                 if (regValue == null || String.Compare((string)regValue, "kbd106.dll", true) != 0)
                 {
                     return true;
                 }
             }
-            catch (Exception ex)
+            catch (Exception)
             {
             }
             return false;
@@ -198,7 +197,7 @@ namespace ControllerUpdate
                     if (setting.ReadBool("StopLog", "EventlogService", true))
                     {
                         regValue = Registry.GetValue("HKEY_LOCAL_MACHINE\\SYSTEM\\CurrentControlSet\\Services\\Eventlog", "start", 0xff);
-                        if (regValue == null || (int)regValue != (int)0x3)
+                        if (regValue == null || (int)regValue != 0x3)
                         {
                             return true;
                         }
@@ -207,7 +206,7 @@ namespace ControllerUpdate
                     if (setting.ReadBool("StopLog", "ThumbnailCache", true))
                     {
                         regValue = Registry.GetValue("HKEY_CURRENT_USER\\Software\\Microsoft\\Windows\\CurrentVersion\\Policies\\Explorer", "NoThumbnailCache", 0xff);
-                        if (regValue == null || (int)regValue != (int)0x4)
+                        if (regValue == null || (int)regValue != 0x4)
                         {
                             return true;
                         }
@@ -216,7 +215,7 @@ namespace ControllerUpdate
                     if (setting.ReadBool("StopLog", "CircularKernelContextLogger", true))
                     {
                         regValue = Registry.GetValue("HKEY_LOCAL_MACHINE\\SYSTEM\\CurrentControlSet\\Control\\WMI\\Autologger\\Circular Kernel Context Logger", "start", 0xff);
-                        if (regValue == null || (int)regValue != (int)0x0)
+                        if (regValue == null || (int)regValue != 0x0)
                         {
                             return true;
                         }
@@ -225,7 +224,7 @@ namespace ControllerUpdate
                     if (setting.ReadBool("StopLog", "WdiContextLog", true))
                     {
                         regValue = Registry.GetValue("HKEY_LOCAL_MACHINE\\SYSTEM\\CurrentControlSet\\Control\\WMI\\Autologger\\WdiContextLog", "start", 0xff);
-                        if (regValue == null || (int)regValue != (int)0x0)
+                        if (regValue == null || (int)regValue != 0x0)
                         {
                             return true;
                         }
@@ -234,7 +233,7 @@ namespace ControllerUpdate
                     if (setting.ReadBool("StopLog", "UBPM", true))
                     {
                         regValue = Registry.GetValue("HKEY_LOCAL_MACHINE\\SYSTEM\\CurrentControlSet\\Control\\WMI\\Autologger\\UBPM", "start", 0xff);
-                        if (regValue == null || (int)regValue != (int)0x0)
+                        if (regValue == null || (int)regValue != 0x0)
                         {
                             return true;
                         }
@@ -243,7 +242,7 @@ namespace ControllerUpdate
                     if (setting.ReadBool("StopLog", "NtfsLog", true))
                     {
                         regValue = Registry.GetValue("HKEY_LOCAL_MACHINE\\SYSTEM\\CurrentControlSet\\Control\\WMI\\Autologger\\NtfsLog", "start", 0xff);
-                        if (regValue == null || (int)regValue != (int)0x0)
+                        if (regValue == null || (int)regValue != 0x0)
                         {
                             return true;
                         }
@@ -252,7 +251,7 @@ namespace ControllerUpdate
                     if (setting.ReadBool("StopLog", "EventLogSystem", true))
                     {
                         regValue = Registry.GetValue("HKEY_LOCAL_MACHINE\\SYSTEM\\CurrentControlSet\\Control\\WMI\\Autologger\\EventLog-System", "start", 0xff);
-                        if (regValue == null || (int)regValue != (int)0x1)
+                        if (regValue == null || (int)regValue != 0x1)
                         {
                             return true;
                         }
@@ -261,7 +260,7 @@ namespace ControllerUpdate
                     if (setting.ReadBool("StopLog", "EventLogSecurity", true))
                     {
                         regValue = Registry.GetValue("HKEY_LOCAL_MACHINE\\SYSTEM\\CurrentControlSet\\Control\\WMI\\Autologger\\EventLog-Security", "start", 0xff);
-                        if (regValue == null || (int)regValue != (int)0x0)
+                        if (regValue == null || (int)regValue != 0x0)
                         {
                             return true;
                         }
@@ -270,7 +269,7 @@ namespace ControllerUpdate
                     if (setting.ReadBool("StopLog", "EventLogApplication", true))
                     {
                         regValue = Registry.GetValue("HKEY_LOCAL_MACHINE\\SYSTEM\\CurrentControlSet\\Control\\WMI\\Autologger\\EventLog-Application", "start", 0xff);
-                        if (regValue == null || (int)regValue != (int)0x0)
+                        if (regValue == null || (int)regValue != 0x0)
                         {
                             return true;
                         }
@@ -279,7 +278,7 @@ namespace ControllerUpdate
                     if (setting.ReadBool("StopLog", "DiagLog", true))
                     {
                         regValue = Registry.GetValue("HKEY_LOCAL_MACHINE\\SYSTEM\\CurrentControlSet\\Control\\WMI\\Autologger\\DiagLog", "start", 0xff);
-                        if (regValue == null || (int)regValue != (int)0x0)
+                        if (regValue == null || (int)regValue != 0x0)
                         {
                             return true;
                         }
@@ -288,7 +287,7 @@ namespace ControllerUpdate
                     if (setting.ReadBool("StopLog", "Audio", true))
                     {
                         regValue = Registry.GetValue("HKEY_LOCAL_MACHINE\\SYSTEM\\CurrentControlSet\\Control\\WMI\\Autologger\\Audio", "start", 0xff);
-                        if (regValue == null || (int)regValue != (int)0x0)
+                        if (regValue == null || (int)regValue != 0x0)
                         {
                             return true;
                         }
@@ -297,7 +296,7 @@ namespace ControllerUpdate
                     if (setting.ReadBool("StopLog", "WUDF", true))
                     {
                         regValue = Registry.GetValue("HKEY_LOCAL_MACHINE\\SOFTWARE\\Microsoft\\Windows NT\\CurrentVersion\\WUDF", "LogEnable", 0xff);
-                        if (regValue == null || (int)regValue != (int)0x0)
+                        if (regValue == null || (int)regValue != 0x0)
                         {
                             return true;
                         }
@@ -306,7 +305,7 @@ namespace ControllerUpdate
                     // The wuauserv and W32Time checks run whenever StopLog is enabled; they have
                     // no switch of their own.
                     regValue = Registry.GetValue("HKEY_LOCAL_MACHINE\\SYSTEM\\CurrentControlSet\\services\\wuauserv", "start", 0xff);
-                    if (regValue == null || (int)regValue != (int)0x3)
+                    if (regValue == null || (int)regValue != 0x3)
                     {
                         return true;
                     }

@@ -56,7 +56,7 @@ Public Class FTPControl
             ftpReq.ContentLength = fileContents.Length
 
             'Requestのストリームに書き込む
-            ftpStream = DirectCast(ftpReq.GetRequestStream(), Stream)
+            ftpStream = ftpReq.GetRequestStream()
             ftpStream.Write(fileContents, 0, fileContents.Length)
 
         Catch ex As SystemException
